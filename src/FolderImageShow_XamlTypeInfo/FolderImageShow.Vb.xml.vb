@@ -414,4 +414,55 @@ Namespace FolderImageShow_XamlTypeInfo
 
     End Class
 
+    ''' <summary>
+    ''' A type of this app: the base type that it was given, and an Activator that makes its
+    ''' instances.
+    ''' </summary>
+    Class XamlUserType
+        Inherits XamlSystemBaseType
+
+        Private _baseType As IXamlType
+
+        Sub New(ByVal provider As XamlTypeInfoProvider, ByVal fullName As String, ByVal fullType As Type, ByVal baseType As IXamlType)
+            MyBase.New(fullName, fullType)
+            _baseType = baseType
+        End Sub
+
+        Public Property Activator As Func(Of Object)
+
+        Public Overrides ReadOnly Property BaseType() As IXamlType
+            Get
+                Return _baseType
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property IsConstructible() As Boolean
+            Get
+                Return Activator IsNot Nothing
+            End Get
+        End Property
+
+        Public Overrides Function ActivateInstance() As Object
+            Return Activator.Invoke()
+        End Function
+
+        ''' <summary>
+        ''' No type of this app's table stands only as a member's return type, so none is a stub.
+        ''' </summary>
+        Public Overrides ReadOnly Property IsReturnTypeStub() As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+
+    End Class
+
+    ''' <summary>
+    ''' A member of a type of this app. The app's types declare no members, so CreateXamlMember
+    ''' makes none.
+    ''' </summary>
+    Class XamlMember
+        Implements IXamlMember
+    End Class
+
 End Namespace
