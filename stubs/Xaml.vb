@@ -108,10 +108,9 @@ Namespace Windows.UI.Xaml
 
         ' The page that the activated window shows, in its frame or by itself.
         Private Shared Function CurrentPage() As FrameworkElement
-            Dim window = Xaml.Window.Current
-            If Not window.Activated Then Return Nothing
-            Dim frame = TryCast(window.Content, Frame)
-            Return TryCast(If(frame IsNot Nothing, frame.Content, window.Content), FrameworkElement)
+            If Not Window.Current.Activated Then Return Nothing
+            Dim frame = TryCast(Window.Current.Content, Frame)
+            Return TryCast(If(frame IsNot Nothing, frame.Content, Window.Current.Content), FrameworkElement)
         End Function
 
         ''' <summary>
