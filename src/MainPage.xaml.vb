@@ -51,8 +51,14 @@ Public NotInheritable Class MainPage
             For Each myFile As IStorageFile In myFileCollections
                 Dim imagesource As BitmapImage = New BitmapImage()
                 ' Files are opened and decoded one at a time, so the ring stays active for the
-                ' whole loop.
-                imagesource.SetSource(Await myFile.OpenReadAsync())
+                ' whole loop; a file that is no image is skipped.
+                Using stream = Await myFile.OpenReadAsync()
+                    Try
+                        imagesource.SetSource(stream)
+                    Catch
+                        Continue For
+                    End Try
+                End Using
                 Image.Add(New ImageInfo() With {.画像名 = imagesource})
             Next
             GridView1.ItemsSource = Image

@@ -23,7 +23,7 @@ Public Class AppTests
         Return DirectCast(page.FindName(name), T)
     End Function
 
-    ' A folder with a 4x3 JPEG and a 2x5 PNG, the PNG first by name.
+    ' A folder with a 4x3 JPEG, a 2x5 PNG, the PNG first by name, and a text file.
     Private Shared Function ImageFolder() As String
         Dim folder = Directory.CreateTempSubdirectory().FullName
         For Each image In {("b.jpg", 4, 3, SKEncodedImageFormat.Jpeg), ("a.png", 2, 5, SKEncodedImageFormat.Png)}
@@ -31,6 +31,7 @@ Public Class AppTests
                 bitmap.Encode(file, image.Item4, 90)
             End Using
         Next
+        File.WriteAllText(Path.Combine(folder, "c.txt"), "no image")
         Return folder
     End Function
 
