@@ -47,7 +47,7 @@ Public NotInheritable Class MainPage
             ProgressRing1.IsEnabled = True
             ' Tiles are collected in a local list and bound only after every file is decoded,
             ' so the grid stays empty until the last image has loaded.
-            Dim Image As New List(Of ImageInfo)()
+            Dim images As New List(Of ImageInfo)()
             For Each myFile As IStorageFile In myFileCollections
                 Dim imagesource As BitmapImage = New BitmapImage()
                 ' Files are opened and decoded one at a time, so the ring stays active for the
@@ -59,9 +59,9 @@ Public NotInheritable Class MainPage
                         Continue For
                     End Try
                 End Using
-                Image.Add(New ImageInfo() With {.画像名 = imagesource})
+                images.Add(New ImageInfo() With {.画像名 = imagesource})
             Next
-            GridView1.ItemsSource = Image
+            GridView1.ItemsSource = images
             ProgressRing1.IsActive = False
             ProgressRing1.IsEnabled = False
         Else
