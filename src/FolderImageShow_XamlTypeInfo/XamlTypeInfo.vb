@@ -286,9 +286,7 @@ Namespace FolderImageShow_XamlTypeInfo
         End Function
 
         Private Function CreateXamlMember(ByVal longMemberName As String) As XamlMember
-            Dim xamlMember As XamlMember = Nothing
-
-            Return xamlMember
+            Return Nothing
         End Function
 
     End Class
